@@ -73,6 +73,8 @@ Public Class Form1
     End Sub
 
     Public Sub PlayBGSound()
+        Dim Player As New SoundPlayer("background_music.wav")
+        Player.PlayLooping()
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
