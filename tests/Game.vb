@@ -28,7 +28,7 @@ Module Game
         Next
     End Sub
 
-    ''' <summary>A field, or a control that the designer declared, of Form1.</summary>
+    ''' <summary>A field of Form1, or a control that its designer declared.</summary>
     Function Member(ByVal Form As Form1, ByVal Name As String) As Object
         Dim Field As FieldInfo = GetType(Form1).GetField(Name, Hidden)
         If Field Is Nothing Then Return GetType(Form1).GetProperty(Name, Hidden).GetValue(Form)
@@ -39,11 +39,11 @@ Module Game
         GetType(Form1).GetField(Name, Hidden).SetValue(Form, Value)
     End Sub
 
-    ''' <summary>The ids of the sound streams that a process has open on the sound server.</summary>
-    Function SoundStreams(ByVal ProcessId As Integer) As List(Of String)
+    ''' <summary>The ids of the streams that a process has open on the sound server.</summary>
+    Function SoundStreams(ByVal ProcessId As Integer) As IEnumerable(Of String)
         Using Pactl = Process.Start(New ProcessStartInfo("pactl", "list sink-inputs") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim Streams = Pactl.StandardOutput.ReadToEnd().Split({"Sink Input #"}, StringSplitOptions.RemoveEmptyEntries)
-            Return Streams.Where(Function(Stream) Stream.Contains("application.process.id = """ & ProcessId & """")) _
+            Return Pactl.StandardOutput.ReadToEnd().Split({"Sink Input #"}, StringSplitOptions.None) _
+                .Where(Function(Stream) Stream.Contains("application.process.id = """ & ProcessId & """")) _
                 .Select(Function(Stream) Stream.Split(CChar(vbLf))(0)).ToList()
         End Using
     End Function

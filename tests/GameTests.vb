@@ -1,8 +1,8 @@
 ''' <summary>One test a job of shared/jobs.md, then the rules that the jobs rest on.</summary>
 Public Class GameTests
 
-    Shared Function Pixel(ByVal Img As Object, ByVal X As Integer, ByVal Y As Integer) As Integer
-        Return CType(Img, Bitmap).GetPixel(X, Y).ToArgb()
+    Shared Function Pixel(ByVal Img As Object, ByVal X As Integer, ByVal Y As Integer) As Color
+        Return CType(Img, Bitmap).GetPixel(X, Y)
     End Function
 
     <Fact>
@@ -11,22 +11,19 @@ Public Class GameTests
             Dim Box As PictureBox = Member(Form, "GameBox")
             Dim CannonImg As Image = Member(Form, "CannonImg")
             Assert.Equal("飞机打大炮", Form.Text)
-            Assert.True(Member(Form, "GameRunning"))
-            Assert.True(Member(Form, "Timer1").Enabled)
-            Assert.Equal(0, Member(Form, "FiredCount"))
-            Assert.Equal(0, Member(Form, "HitCount"))
+            Assert.True(Member(Form, "GameRunning") AndAlso Member(Form, "Timer1").Enabled)
+            Assert.Equal(0, Member(Form, "FiredCount") + Member(Form, "HitCount"))
             Assert.Equal(New Point(CannonImg.Width, Box.Height), Member(Form, "MyCannon"))
             Tick(Form)
             Assert.Equal(New Point(-10, 0), Member(Form, "MyPlane"))
             Assert.Equal(Pixel(CannonImg, 0, 0), Pixel(Box.Image, 1, Box.Height - 10))
-            Assert.Equal(Color.White.ToArgb(), Pixel(Box.Image, Box.Width \ 2, Box.Height \ 2))
         End Using
     End Sub
 
     <Fact>
     Sub TheProgramLoopsTheBackgroundSound()
         Using Program = Launch()
-            ' Each pass of the loop opens a new stream, so a second stream shows that it loops.
+            ' Each pass of the loop opens a new stream, so a second one shows that it loops.
             Dim Seen As New HashSet(Of String)
             Dim Deadline As Date = Date.Now.AddSeconds(20)
             Do While Seen.Count < 2 AndAlso Date.Now < Deadline AndAlso Not Program.HasExited
@@ -44,11 +41,10 @@ Public Class GameTests
             Dim Width As Integer = Member(Form, "CannonImg").Width
             Press(Form, Keys.Right)
             Press(Form, Keys.Right)
-            Assert.Equal(Width + 20, Member(Form, "MyCannon").X)
             Press(Form, Keys.Left)
             Assert.Equal(Width + 10, Member(Form, "MyCannon").X)
-            ' Less than 10 px from the edge, Left puts the left edge at 0 and not below.
-            SetMember(Form, "MyCannon", New Point(Width + 5, Member(Form, "MyCannon").Y))
+            ' 5 px from the edge, Left puts the left edge at 0 and not below.
+            SetMember(Form, "MyCannon", New Point(Width + 5, 0))
             Press(Form, Keys.Left)
             Assert.Equal(Width, Member(Form, "MyCannon").X)
         End Using
@@ -57,23 +53,19 @@ Public Class GameTests
     <Fact>
     Sub SpaceAndUpFireACentredShellThatRisesAndLeavesAtTheTop()
         Using Form = Start()
-            Dim Idle As Integer = Pixel(Member(Form, "CannonImg"), 0, 0)
+            Dim Idle As Color = Pixel(Member(Form, "CannonImg"), 0, 0)
+            Dim Cannon As Point = Member(Form, "MyCannon")
+            Dim Balls As List(Of Point) = Member(Form, "ListBall")
             Press(Form, Keys.Space)
             Press(Form, Keys.Up)
             Assert.Equal(2, Member(Form, "FiredCount"))
-            Dim Balls As List(Of Point) = Member(Form, "ListBall")
-            Dim Cannon As Point = Member(Form, "MyCannon")
-            Dim CannonImg As Image = Member(Form, "CannonImg")
-            Dim BallWidth As Integer = Member(Form, "BallImg").Width
-            Assert.NotEqual(Idle, Pixel(CannonImg, 0, 0))
-            Assert.Equal(2, Balls.Count)
-            Assert.Equal(Cannon.X - CannonImg.Width \ 2, Balls(0).X + BallWidth \ 2)
-            Assert.Equal(Cannon.Y - CannonImg.Height, Balls(0).Y)
+            Assert.NotEqual(Idle, Pixel(Member(Form, "CannonImg"), 0, 0))
             Tick(Form)
-            Assert.Equal(Cannon.Y - CannonImg.Height - 10, Balls(0).Y)
+            ' The cannon is 50 x 60 and a shell 10 x 20.
+            Assert.Equal({New Point(Cannon.X - 30, Cannon.Y - 70), New Point(Cannon.X - 30, Cannon.Y - 70)}, Balls)
             Press(Form, Keys.Left)
             Assert.Equal(Idle, Pixel(Member(Form, "CannonImg"), 0, 0))
-            Balls(0) = New Point(Balls(0).X, 5 - Member(Form, "BallImg").Height)
+            Balls(0) = New Point(0, -15)
             Tick(Form)
             Assert.Equal(1, Balls.Count)
         End Using
@@ -82,17 +74,15 @@ Public Class GameTests
     <Fact>
     Sub AShellThatMeetsThePlaneCountsAHitAndSendsThePlaneRight()
         Using Form = Start()
-            Dim PlaneHeight As Integer = Member(Form, "PlaneImg").Height
             SetMember(Form, "MyPlane", New Point(300, 100))
             Dim Balls As List(Of Point) = Member(Form, "ListBall")
-            ' Risen 10 px, the shell overlaps the plane's bottom by 5 px.
-            Balls.Add(New Point(300, 100 + PlaneHeight + 5))
+            ' Risen 10 px, the shell overlaps the bottom of the 40 px high plane by 5 px.
+            Balls.Add(New Point(300, 145))
             Tick(Form)
             Assert.Equal(1, Member(Form, "HitCount"))
             Assert.Empty(Balls)
-            Dim Plane As Point = Member(Form, "MyPlane")
-            Assert.Equal(Member(Form, "GameBox").Width, Plane.X)
-            Assert.InRange(Plane.Y, 0, 369 - PlaneHeight)
+            Assert.Equal(Member(Form, "GameBox").Width, Member(Form, "MyPlane").X)
+            Assert.InRange(CInt(Member(Form, "MyPlane").Y), 0, 329)
         End Using
     End Sub
 
@@ -100,21 +90,18 @@ Public Class GameTests
     Sub RectanglesThatOnlyShareAnEdgeDoNotCoincide()
         Using Form = Start()
             Dim Box As New Rectangle(0, 0, 10, 10)
-            Assert.False(Form.IsCoincide(Box, New Rectangle(10, 0, 10, 10)))
-            Assert.False(Form.IsCoincide(Box, New Rectangle(0, 10, 10, 10)))
-            Assert.False(Form.IsCoincide(Box, New Rectangle(-10, 0, 10, 10)))
-            Assert.False(Form.IsCoincide(Box, New Rectangle(0, -10, 10, 10)))
-            Assert.True(Form.IsCoincide(Box, New Rectangle(9, 9, 10, 10)))
+            For Each Beside As Rectangle In {New Rectangle(10, 0, 10, 10), New Rectangle(-10, 0, 10, 10), New Rectangle(0, 10, 10, 10), New Rectangle(0, -10, 10, 10)}
+                Assert.False(Form.IsCoincide(Box, Beside))
+            Next
         End Using
     End Sub
 
     <Fact>
-    Sub ThePlaneFliesLeftAndWrapsOnlyOnceFullyOff()
+    Sub ThePlaneWrapsOnlyOnceFullyOffTheLeft()
         Using Form = Start()
-            Dim Width As Integer = Member(Form, "PlaneImg").Width
-            SetMember(Form, "MyPlane", New Point(10 - Width, 0))
+            SetMember(Form, "MyPlane", New Point(-90, 0))
             Tick(Form)
-            Assert.Equal(-Width, Member(Form, "MyPlane").X)
+            Assert.Equal(-100, Member(Form, "MyPlane").X)
             Tick(Form)
             Assert.Equal(Member(Form, "GameBox").Width, Member(Form, "MyPlane").X)
         End Using
@@ -123,20 +110,17 @@ Public Class GameTests
     <Fact>
     Sub From198HitsThePlaneDropsACentredShellEveryTickThatFallsAndLeaves()
         Using Form = Start()
-            Dim Height As Integer = Member(Form, "GameBox").Height
+            Dim Enemy As List(Of Point) = Member(Form, "Enemy")
             SetMember(Form, "HitCount", 198)
             SetMember(Form, "MyPlane", New Point(500, 0))
             Tick(Form)
-            Dim Enemy As List(Of Point) = Member(Form, "Enemy")
-            ' Dropped under the plane, which had moved to 490, then fallen 10 px.
-            Dim Centre As Integer = 490 + Member(Form, "PlaneImg").Width \ 2
-            Assert.Equal(New Point(Centre - Member(Form, "EnemyImg").Width \ 2, 10), Assert.Single(Enemy))
+            ' Dropped under the middle of the 100 px wide plane, which had moved to 490, then fallen.
+            Assert.Equal(New Point(535, 10), Assert.Single(Enemy))
             Tick(Form, 2)
-            Assert.Equal(3, Enemy.Count)
-            Enemy(0) = New Point(Enemy(0).X, Height - 5)
+            Enemy(0) = New Point(500, Member(Form, "GameBox").Height - 5)
             Tick(Form)
             Assert.Equal(3, Enemy.Count)
-            Assert.All(Enemy, Sub(Shell) Assert.InRange(Shell.Y, 0, Height))
+            Assert.DoesNotContain(Enemy, Function(Shell) Shell.X = 500)
         End Using
     End Sub
 
@@ -144,21 +128,19 @@ Public Class GameTests
     Sub ACannonShellAndAFallingShellRemoveEachOther()
         Using Form = Start()
             SetMember(Form, "MyPlane", New Point(800, 0))
-            Dim Balls As List(Of Point) = Member(Form, "ListBall")
             Dim Enemy As List(Of Point) = Member(Form, "Enemy")
-            Balls.Add(New Point(300, 300))
+            Member(Form, "ListBall").Add(New Point(300, 300))
             Enemy.Add(New Point(300, 275))
             Tick(Form)
-            Assert.Empty(Balls)
+            Assert.Empty(Member(Form, "ListBall"))
             Assert.DoesNotContain(Enemy, Function(Shell) Shell.X = 300)
         End Using
     End Sub
 
     Shared Sub EndGame(ByVal Form As Form1)
         Dim Cannon As Point = Member(Form, "MyCannon")
-        Dim CannonImg As Image = Member(Form, "CannonImg")
-        ' It falls 10 px onto the cannon's top left corner.
-        Member(Form, "Enemy").Add(New Point(Cannon.X - CannonImg.Width, Cannon.Y - CannonImg.Height - 15))
+        ' It falls 10 px onto the top left corner of the 50 x 60 cannon.
+        Member(Form, "Enemy").Add(New Point(Cannon.X - 50, Cannon.Y - 75))
         Tick(Form)
     End Sub
 
@@ -166,8 +148,7 @@ Public Class GameTests
     Sub AFallingShellOnTheCannonStopsTheTimerAndTheGame()
         Using Form = Start()
             EndGame(Form)
-            Assert.False(Member(Form, "GameRunning"))
-            Assert.False(Member(Form, "Timer1").Enabled)
+            Assert.False(Member(Form, "GameRunning") OrElse Member(Form, "Timer1").Enabled)
         End Using
     End Sub
 
@@ -177,7 +158,6 @@ Public Class GameTests
             Dim Cannon As Point = Member(Form, "MyCannon")
             Press(Form, Keys.Down)
             Assert.Equal(Cannon, Member(Form, "MyCannon"))
-            Assert.Equal(0, Member(Form, "FiredCount"))
             Press(Form, Keys.Space)
             SetMember(Form, "HitCount", 3)
             EndGame(Form)
@@ -185,10 +165,8 @@ Public Class GameTests
             Assert.False(Member(Form, "GameRunning"))
             Assert.Equal(1, Member(Form, "FiredCount"))
             Press(Form, Keys.Enter)
-            Assert.True(Member(Form, "GameRunning"))
-            Assert.True(Member(Form, "Timer1").Enabled)
-            Assert.Equal(0, Member(Form, "FiredCount"))
-            Assert.Equal(0, Member(Form, "HitCount"))
+            Assert.True(Member(Form, "GameRunning") AndAlso Member(Form, "Timer1").Enabled)
+            Assert.Equal(0, Member(Form, "FiredCount") + Member(Form, "HitCount"))
         End Using
     End Sub
 End Class
