@@ -8,10 +8,15 @@ Public Class Form1
     Const SND_SYNC As Int32 = 0
     Const SND_ASYNC As Int32 = 1
     Dim Graph As Graphics
-    Dim CannonImg As Image = Image.FromFile("大炮.png")
+    ' Both cannon images are loaded once; key presses and shots only swap between them.
+    Dim IdleCannonImg As Image = Image.FromFile("大炮.png")
+    Dim FiringCannonImg As Image = Image.FromFile("大炮发射.png")
+    Dim CannonImg As Image = IdleCannonImg
     Dim BallImg As Image = Image.FromFile("炮弹.png")
     Dim PlaneImg As Image = Image.FromFile("飞机.png")
     Dim EnemyImg As Image = Image.FromFile("敌人炮弹.png")
+    Dim KeyFont As New Drawing.Font("宋体", 12)
+    Dim InfoFont As New Drawing.Font("微软雅黑", 20)
     ''' <summary>
     ''' MyCannon holds the bottom-right corner of the cannon image, so drawing, erasing and hit
     ''' boxes all subtract the image size from it.
@@ -29,11 +34,11 @@ Public Class Form1
 
     Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If GameRunning Then
-            ' Reloading the idle image undoes the firing image that Fired swaps in.
-            CannonImg = Image.FromFile("大炮.png")
+            ' The idle image undoes the firing image that Fired swaps in.
+            CannonImg = IdleCannonImg
             ' The old spot is erased before the position changes.
             DeleteCannon()
-            Graph.DrawString("按下了" + e.KeyCode.ToString, New Drawing.Font("宋体", 12), Brushes.Black, 0, 0)
+            Graph.DrawString("按下了" + e.KeyCode.ToString, KeyFont, Brushes.Black, 0, 0)
             Select Case e.KeyCode
                 Case Keys.Space, Keys.Up
                     Fired()
@@ -92,8 +97,8 @@ Public Class Form1
         GameBox.Refresh()
     End Sub
     Sub DrawInfo()
-        Graph.DrawString("击中 " + HitCount.ToString + " 次", New Drawing.Font("微软雅黑", 20), Brushes.Black, 0, 0)
-        Graph.DrawString("发射 " + FiredCount.ToString + " 次", New Drawing.Font("微软雅黑", 20), Brushes.Black, 0, 25)
+        Graph.DrawString("击中 " + HitCount.ToString + " 次", InfoFont, Brushes.Black, 0, 0)
+        Graph.DrawString("发射 " + FiredCount.ToString + " 次", InfoFont, Brushes.Black, 0, 25)
     End Sub
 
     Sub CheckBallEnemy()
@@ -188,7 +193,7 @@ Public Class Form1
         GameRunning = False
         Timer1.Enabled = False
         Debug.Print(PlaySound("ball_bounce.wav", 0, SND_FILENAME Or SND_ASYNC))
-        Graph.DrawString("游戏结束!", New Drawing.Font("微软雅黑", 20), Brushes.Black, 25, 0)
+        Graph.DrawString("游戏结束!", InfoFont, Brushes.Black, 25, 0)
         ' The timer is stopped, so this is the last redraw and the message stays on screen.
         GameBox.Refresh()
     End Sub
@@ -206,7 +211,7 @@ Public Class Form1
         Ball.X = MyCannon.X - CannonImg.Width / 2 - BallImg.Width / 2
         Ball.Y = MyCannon.Y - CannonImg.Height
         ListBall.Add(Ball)
-        CannonImg = Image.FromFile("大炮发射.png")
+        CannonImg = FiringCannonImg
         FiredCount += 1
     End Sub
 
