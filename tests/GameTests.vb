@@ -1,4 +1,4 @@
-''' <summary>One test a job of shared/jobs.md, then the rules that the jobs rest on.</summary>
+''' <summary>One test for each thing the game does, then the rules that those rest on.</summary>
 Public Class GameTests
 
     Shared Function Pixel(ByVal Img As Object, ByVal X As Integer, ByVal Y As Integer) As Color
